@@ -22,6 +22,7 @@ Public Class FLista
         Dim lTabella As New DataTable("Stampante")
         Dim lNome As String
         Dim lDriver As PrinterSettings
+        Dim lRiga As DataRow
         lTabella.Columns.Add("Nome")
         lTabella.Columns.Add("Predefinita", GetType(Boolean))
         If ForzaDriver Then
@@ -30,13 +31,11 @@ Public Class FLista
         End If
         Dim lPredefinita As String = New PrinterSettings().PrinterName
         For Each lNome In PrinterSettings.InstalledPrinters
+            lRiga = lTabella.Rows.Add(lNome, lNome = lPredefinita)
             If ForzaDriver Then
                 lDriver = New PrinterSettings With {.PrinterName = lNome}
-                lTabella.Rows.Add(lNome, lNome = lPredefinita,
-                    String.Join("; ", lDriver.PaperSizes.Cast(Of PaperSize).Select(Function(f) f.PaperName)),
-                    String.Join("; ", lDriver.PaperSources.Cast(Of PaperSource).Select(Function(c) c.SourceName)))
-            Else
-                lTabella.Rows.Add(lNome, lNome = lPredefinita)
+                lRiga("Formati") = String.Join("; ", lDriver.PaperSizes.Cast(Of PaperSize).Select(Function(f) f.PaperName))
+                lRiga("Cassetti") = String.Join("; ", lDriver.PaperSources.Cast(Of PaperSource).Select(Function(c) c.SourceName))
             End If
         Next
         Return lTabella
